@@ -1,4 +1,4 @@
-<%@ Page Title="" Language="VB" MasterPageFile="~/CRM/CRMHome.master" AutoEventWireup="false" CodeFile="CRMHISInformation.aspx.vb" Inherits="CRM_CRMHISInformation" %>
+<%@ Page Title="" Language="VB" MasterPageFile="~/CRM/CRMHome.master" AutoEventWireup="false" CodeBehind="CRMHISInformation.aspx.vb" Inherits="CRM_CRMHISInformation" %>
 
 <asp:Content ID="Content1" ContentPlaceHolderID="head" runat="Server">
     <script type="text/javascript">
@@ -15,7 +15,7 @@
 
             $('body').on('keyup', '#txtSearchPatient', function (e) {
                 e.preventDefault();
-                if (e.keycode == 13)
+                if (e.keyCode == 13)
                 {
                 
                     $('body').find('#btnSearchPatient').click();
