@@ -13,11 +13,10 @@
                 }
             });
 
-            $('body').on('keyup', '#txtSearchPatient', function (e) {
-                e.preventDefault();
+            $('body').on('keydown', '#txtSearchPatient', function (e) {
                 if (e.keyCode == 13)
                 {
-                
+                    e.preventDefault();
                     $('body').find('#btnSearchPatient').click();
                 }
             });

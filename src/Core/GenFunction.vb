@@ -19,11 +19,18 @@ Namespace Cylaza.Mediware.CAS.Core
         End Sub
 
         ''' <summary>
-        ''' Registers <paramref name="script"/> with the page's ScriptManager to run once the document is ready,
-        ''' after a full load and after an UpdatePanel's async postback alike. Each different script is sent once.
+        ''' Registers <paramref name="script"/> with the page's ScriptManager (each different script once) to run in the
+        ''' browser: after an UpdatePanel's async postback, as soon as its content is in; after a full load, once the
+        ''' document is ready and, where the page's ready handler starts an async postback, when that ends, so that
+        ''' the script finds the content it brings.
         ''' </summary>
         Public Sub RunScript(ByVal page As Page, ByVal script As String, ByVal addScriptTags As Boolean)
-            ScriptManager.RegisterStartupScript(page, page.GetType(), script, "$(function () {" & script & "});", addScriptTags)
+            Dim _run As String = script
+            If Not ScriptManager.GetCurrent(page).IsInAsyncPostBack Then
+                _run = "$(function () { var prm = Sys.WebForms.PageRequestManager.getInstance(), run = function () { prm.remove_endRequest(run); " &
+                       script & " }; if (prm.get_isInAsyncPostBack()) { prm.add_endRequest(run); } else { run(); } });"
+            End If
+            ScriptManager.RegisterStartupScript(page, page.GetType(), script, _run, addScriptTags)
         End Sub
 
         ''' <summary>
