@@ -9,7 +9,7 @@ Namespace Cylaza.Mediware.CAS.Core
     Public Class GenFunction
 
         ''' <summary>The hospital system's sign-in page (in this repository, the stand-in of stubs/SignInStandIn.vb).</summary>
-        Public Const SignInUrl As String = "~/Login.aspx"
+        Private Const SignInUrl As String = "~/Login.aspx"
 
         ''' <summary>Sends a request with no signed-in user to the sign-in page and ends it there.</summary>
         Public Sub CheckCRMSession()
