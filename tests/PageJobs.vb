@@ -37,7 +37,7 @@ Public Class PageJobs
 
         Dim clinical As String = PostBack(client, page, "btnTempLoadMenu", "Clinical")
         Assert.Contains("<a href='../html/PageLoad.html' class='CrmSubHead' >&nbsp;&nbsp;Admissions</a>", clinical)
-        Assert.Contains("<a href='https://bills.example/his/IcdBasedReport.aspx?Pfrom=CRM&uId=U1 &uName=Tester' class='CrmSubHead' >", clinical)
+        Assert.Contains("<a href='https://bills.example/his/IcdBasedReport.aspx?Pfrom=CRM&uId=U1&uName=Tester' class='CrmSubHead' >", clinical)
         Assert.Contains("Selected Patient", clinical)
         Assert.DoesNotContain("Refunds", clinical)
         Assert.Contains("setSelected();", clinical)

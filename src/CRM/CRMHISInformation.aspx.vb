@@ -60,7 +60,7 @@ Partial Public Class CRM_CRMHISInformation
                             _listClass = ""
                             If _eachmenuDR("MenuUrl") = "[ICDWiseDiseaseAnalysis]" Then
                                 _billHistoryUrl = _tempBll.GetBillHistoryUrl(Session("HoCode"))
-                                _eachmenuDR("MenuUrl") = _billHistoryUrl & "/IcdBasedReport.aspx?Pfrom=CRM&uId=" & Session("UserCode") & " &uName=" & Session("UserName") & ""
+                                _eachmenuDR("MenuUrl") = _billHistoryUrl & "/IcdBasedReport.aspx?Pfrom=CRM&uId=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserCode"))) & "&uName=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserName"))) & ""
                                 _listClass = "MenuClass"
                             End If
                             '************************************************************
@@ -143,8 +143,8 @@ Partial Public Class CRM_CRMHISInformation
             ptno = _ptBll.PatientNumberConvert(ptno)
             _cri.Add("PtNo", "=", ptno.Trim, "")
             HttpContext.Current.Session("CRMPtno") = ptno.Trim
+            _patientdt = _ptBll.RetrieveAsDt(_cri, "", "")
         End If
-        _patientdt = _ptBll.RetrieveAsDt(_cri, "", "")
         _patinfo = New CrmPatientInfo()
         For Each _dr As DataRow In _patientdt.Rows
             _patinfo.PtId = _dr("PtNo")
