@@ -28,7 +28,6 @@ Partial Public Class CRM_CRMHISInformation
     Private Sub LoadSelectedMenu(ByVal menuID As String)
         Dim _menuBll As New MenuBLL()
         Dim _userMenuDT As New DataTable()
-        Dim _apirl As String = ""
         Dim _tempBll As New PAssessmentBLL
         Dim _billHistoryUrl As String = ""
         Try
@@ -133,7 +132,6 @@ Partial Public Class CRM_CRMHISInformation
     End Sub
     <System.Web.Services.WebMethod()>
     Public Shared Function getPatientInformation(ByVal ptno As String) As String
-        Dim _patientno As String = ""
         Dim _cri As New Criteria
         Dim _patientdt As DataTable
         Dim _ptBll As New PatientBLL
