@@ -28,7 +28,7 @@ Partial Public Class CRM_CRMHISInformation
     Private Sub LoadSelectedMenu(ByVal menuID As String)
         Dim _menuBll As New MenuBLL()
         Dim _userMenuDT As New DataTable()
-        Dim _tempBll As New PAssessmentBLL
+        Dim _assessmentBll As New PAssessmentBLL
         Dim _billHistoryUrl As String = ""
         Try
             _userMenuDT = _menuBll.GetUserMenuData(Session("HoCode"), Session("UserCode"), Session("UserName"), "CM", "E", "UM")
@@ -58,7 +58,7 @@ Partial Public Class CRM_CRMHISInformation
                             'Added for including the icd10 code based disease analysis  modified on 20180918 to fix bill history not getting CRMHISINFOmenu
                             _listClass = ""
                             If _eachmenuDR("MenuUrl") = "[ICDWiseDiseaseAnalysis]" Then
-                                _billHistoryUrl = _tempBll.GetBillHistoryUrl(Session("HoCode"))
+                                _billHistoryUrl = _assessmentBll.GetBillHistoryUrl(Session("HoCode"))
                                 _eachmenuDR("MenuUrl") = _billHistoryUrl & "/IcdBasedReport.aspx?Pfrom=CRM&uId=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserCode"))) & "&uName=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserName"))) & ""
                                 _listClass = "MenuClass"
                             End If
