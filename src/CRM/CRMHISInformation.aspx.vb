@@ -59,7 +59,7 @@ Partial Public Class CRM_CRMHISInformation
                             _listClass = ""
                             If _eachmenuDR("MenuUrl") = "[ICDWiseDiseaseAnalysis]" Then
                                 _billHistoryUrl = _assessmentBll.GetBillHistoryUrl(Session("HoCode"))
-                                _eachmenuDR("MenuUrl") = _billHistoryUrl & "/IcdBasedReport.aspx?Pfrom=CRM&uId=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserCode"))) & "&uName=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserName"))) & ""
+                                _eachmenuDR("MenuUrl") = _billHistoryUrl & "/IcdBasedReport.aspx?Pfrom=CRM&uId=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserCode"))) & "&uName=" & HttpUtility.UrlEncode(Convert.ToString(Session("UserName")))
                                 _listClass = "MenuClass"
                             End If
                             '************************************************************
@@ -164,12 +164,7 @@ Partial Public Class CRM_CRMHISInformation
             _patinfo.PtMobile = _contacts
         Next
 
-        Dim _ser As JavaScriptSerializer
-        Dim _jsonByn As String
-
-        _ser = New JavaScriptSerializer()
-        _jsonByn = _ser.Serialize(_patinfo)
-        Return _jsonByn
+        Return New JavaScriptSerializer().Serialize(_patinfo)
     End Function
     Protected Sub btnHidClear_ServerClick(sender As Object, e As EventArgs) Handles btnHidClear.ServerClick
         Session.Remove("CRMPtno")
