@@ -104,7 +104,7 @@ Partial Public Class CRM_CRMHISInformation
                 Dim _menuGroup As String = ""
                 _sb.AppendLine("<ul>")
                 Dim _index As Integer = 0
-                _sb.AppendLine("<li><a href='" & _loadURL & "'  id='" & "MenuAll" & "' data-menugroup='" & "MenuAll" & "' data-index='" & (0) & "'>" & " All" & "</a></li>")
+                _sb.AppendLine("<li><a href='" & _loadURL & "'  id='MenuAll' data-menugroup='MenuAll' data-index='0'> All</a></li>")
                 For Each _dr As DataRow In _userMenuDT.Select()
                     If Not IsDBNull(_dr("CMENU_UNIQUEID")) AndAlso _dr("CMENU_UNIQUEID") = "CRM_HIS_INFO_MENU" Then
                         If _menuGroup <> _dr("MENUGROUP") Then
